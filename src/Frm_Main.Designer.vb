@@ -220,6 +220,7 @@ Partial Class Frm_Main
         Me.Controls.Add(Me.Pic_Out)
         Me.Controls.Add(Me.Pic_Src)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.KeyPreview = True
         Me.MinimumSize = New System.Drawing.Size(384, 310)
         Me.Name = "Frm_Main"
         Me.Text = "Form1"
