@@ -53,7 +53,8 @@ Public Class FrmMainTests
         Return Count
     End Function
 
-    ' Mono's Windows Forms keeps to the first thread that runs a form, so every form runs on this one.
+    ' Under Mono a form's timer ticked only on the first thread that ran a form, so every form is made
+    ' and run on this one thread.
     Private Shared ReadOnly Work As New Concurrent.BlockingCollection(Of Action)
     Private Shared ReadOnly UI As Thread = StartUI()
 
