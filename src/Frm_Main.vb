@@ -30,8 +30,8 @@ Public Class Frm_Main
 
         '初期処理が完了してからウィンドウを表示する
         Show()
-        ' This handler has not returned yet, so the window is painted here; no messages are pumped until
-        ' the loop reaches DoEvents.
+        ' This handler has not returned yet, so the window is painted here; no messages are pumped
+        ' until the loop reaches DoEvents.
         Refresh()
 
         'メインループ開始
