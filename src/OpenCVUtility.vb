@@ -234,6 +234,12 @@ Public Module OpenCVUtility
         ' イメージを開放
         Public Sub Release()
             CxCore.cvReleaseImage(mImagePtr)
+            ' 保存ずみのビットマップも開放し, 保存ずみの構造体を無効にする
+            If mBitmap IsNot Nothing Then
+                mBitmap.Dispose()
+                mBitmap = Nothing
+            End If
+            Update()
         End Sub
     End Class
 

@@ -28,7 +28,9 @@ Public Class IplImageWrapperTests
         Assert.Equal(New Size(2, 2), Bmp.Size)
         Assert.Equal(Color.FromArgb(200, 200, 200).ToArgb(), Bmp.GetPixel(0, 0).ToArgb())
         Assert.Equal(Color.FromArgb(20, 20, 20).ToArgb(), Bmp.GetPixel(1, 1).ToArgb())
+        ' Releasing the image also frees the bitmap made from it.
         Grey.Release()
+        Assert.Throws(Of ArgumentException)(Function() Bmp.Width)
         Colour.Release()
     End Sub
 
