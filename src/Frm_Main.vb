@@ -50,8 +50,8 @@ Public Class Frm_Main
         'メインループが実行中なら中断する
         If mIsRunning Then
             ' Frm_Main_Load is still inside MainLoop at this point, so the close is cancelled and
-            ' only the flag is cleared. When the loop ends, it runs Destory and calls Close again, and
-            ' that second close finds the flag False and goes through.
+            ' only the flag is cleared. When the loop ends, it runs Destory and calls Close again,
+            ' and that second close finds the flag False and goes through.
             mIsRunning = False
             'ウィンドウを閉じる動作をキャンセルする
             'この後でメインループが中断して処理が完了した状態でカンセル不可能なタイミングで
@@ -150,8 +150,8 @@ Public Class Frm_Main
             grOut.DrawImage(ImgOut.Bitmap, New Point(0, 0))
             Pic_Out.Refresh()
 
-            ' This is the only place queued UI events run while Frm_Main_Load is blocked in the loop.
-            ' Without it the flag handlers never fire and the window stops repainting.
+            ' This is the only place queued UI events run while Frm_Main_Load is blocked in the
+            ' loop. Without it the flag handlers never fire and the window stops repainting.
             Application.DoEvents()
         Loop
 
