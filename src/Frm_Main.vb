@@ -20,7 +20,7 @@ Public Class Frm_Main
 
     ''' <summary>エントリポイント、メインループを呼びます。</summary>
     ''' <remarks></remarks>
-    Private Sub Frm_Main_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+    Private Sub Frm_Main_Shown(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         'コンソール出力をトレースリスナーに登録する
         '（Debug.WriteLineの出力がコンソールに出力されるようになる）
         Trace.Listeners.Add(New TextWriterTraceListener(Console.Out))
@@ -49,7 +49,7 @@ Public Class Frm_Main
     Private Sub Frm_Main_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         'メインループが実行中なら中断する
         If mIsRunning Then
-            ' Frm_Main_Load is still inside MainLoop at this point, so the close is cancelled and
+            ' Frm_Main_Shown is still inside MainLoop at this point, so the close is cancelled and
             ' only the flag is cleared. When the loop ends, it runs Destory and calls Close again,
             ' and that second close finds the flag False and goes through.
             mIsRunning = False
@@ -122,7 +122,7 @@ Public Class Frm_Main
     Public Sub MainLoop()
         ' This prevents a second loop from starting while one is already running.
         If mIsRunning Then Exit Sub
-        ' Setup leaves mCap zero when no camera opened, so the loop is skipped and Frm_Main_Load
+        ' Setup leaves mCap zero when no camera opened, so the loop is skipped and Frm_Main_Shown
         ' goes straight on to Close.
         If mCap = IntPtr.Zero Then Exit Sub
 
@@ -150,7 +150,7 @@ Public Class Frm_Main
             grOut.DrawImage(ImgOut.Bitmap, New Point(0, 0))
             Pic_Out.Refresh()
 
-            ' This is the only place queued UI events run while Frm_Main_Load is blocked in the
+            ' This is the only place queued UI events run while Frm_Main_Shown is blocked in the
             ' loop. Without it the flag handlers never fire and the window stops repainting.
             Application.DoEvents()
         Loop
