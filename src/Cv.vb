@@ -26,12 +26,12 @@ Public Class Cv
 
     ' CVAPI(void)  cvPyrDown( const CvArr* src, CvArr* dst, int filter CV_DEFAULT(CV_GAUSSIAN_5x5) );
     <DllImport("cv", CallingConvention:=CallingConvention.Cdecl)> _
-    Public Shared Sub cvPyrDown(ByVal src As IntPtr, ByVal dst As IntPtr, ByVal filter As Integer)
+    Public Shared Sub cvPyrDown(ByVal src As IntPtr, ByVal dst As IntPtr, ByVal filter As CvTypes.CvFilter)
     End Sub
 
     ' CVAPI(void)  cvPyrUp( const CvArr* src, CvArr* dst, int filter CV_DEFAULT(CV_GAUSSIAN_5x5) );
     <DllImport("cv", CallingConvention:=CallingConvention.Cdecl)> _
-    Public Shared Sub cvPyrUp(ByVal src As IntPtr, ByVal dst As IntPtr, ByVal filter As Integer)
+    Public Shared Sub cvPyrUp(ByVal src As IntPtr, ByVal dst As IntPtr, ByVal filter As CvTypes.CvFilter)
     End Sub
 
     ' CVAPI(double)  cvThreshold( const CvArr*  src, CvArr*  dst, double  threshold,

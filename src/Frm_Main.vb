@@ -176,8 +176,8 @@ Public Class Frm_Main
         '他の方法もあるがこれでもガウシアンフィルタとして機能する
         'デモとして割り切っているためこのような方法としている。
         Dim ImgW As New OpenCVUtility.IplImageWrapper(SrcImg.Data.width \ 2, SrcImg.Data.height \ 2, 3)
-        Cv.cvPyrDown(SrcImg.Ptr, ImgW.Ptr, 7)
-        Cv.cvPyrUp(ImgW.Ptr, ImgNoise.Ptr, 7)
+        Cv.cvPyrDown(SrcImg.Ptr, ImgW.Ptr, CvTypes.CvFilter.CV_GAUSSIAN_5x5)
+        Cv.cvPyrUp(ImgW.Ptr, ImgNoise.Ptr, CvTypes.CvFilter.CV_GAUSSIAN_5x5)
         ' The channel and straightened views overwrite OutImg later only when their option is
         ' checked. If Opt_Rectangle is checked and no shape is found, OutImg keeps its previous
         ' contents.
