@@ -199,12 +199,12 @@ Public Class Frm_Main
             CxCore.cvSetImageCOI(ImgNoise.Ptr, Count)
             CxCore.cvCopy(ImgNoise.Ptr, ImgTemp.Ptr, IntPtr.Zero)
             '2値化処理
-            Cv.cvThreshold(ImgTemp.Ptr, ImgTemp.Ptr, Convert.ToDouble(Nud_Binary.Value), 255, Cv.CV_THRESH_BINARY)
+            Cv.cvThreshold(ImgTemp.Ptr, ImgTemp.Ptr, Nud_Binary.Value, 255, Cv.CV_THRESH_BINARY)
             '2値画像出力チェック
             If RadioButtonAry(Count - 1).Checked Then Cv.cvCvtColor(ImgTemp.Ptr, OutImg.Ptr, Cv.CV_GRAY2RGB)
 
             '四角を探す
-            Dim FindSize As Integer = FindRectangle(ImgTemp, Convert.ToDouble(Nud_MinSize.Value), Convert.ToDouble(Nud_MaxAngle.Value), ResultPoint2)
+            Dim FindSize As Integer = FindRectangle(ImgTemp, Nud_MinSize.Value, Nud_MaxAngle.Value, ResultPoint2)
 
             ' The comparison is strict, so on equal areas the earlier channel is kept.
             ' FindRectangle leaves ResultPoint2 untouched when it returns 0, so points from an
@@ -473,7 +473,7 @@ Public Class Frm_Main
         CxTypes.cvmSet(Mat, 1, 2, CxTypes.cvmGet(Mat, 1, 2) - CvPt.y)
 
         ' Pixels that have no source are filled with the black scalar.
-        Cv.cvWarpAffine(SrcImg.Ptr, OutImg.Ptr, Mat, CInt(Cv.CV_INTER_LINEAR + Cv.CV_WARP_FILL_OUTLIERS), New CxTypes.CvScalar(0, 0, 0, 0))
+        Cv.cvWarpAffine(SrcImg.Ptr, OutImg.Ptr, Mat, Cv.CV_INTER_LINEAR + Cv.CV_WARP_FILL_OUTLIERS, New CxTypes.CvScalar(0, 0, 0, 0))
 
         CxCore.cvReleaseMat(Mat)
 
